@@ -1,0 +1,22 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="WebApplication1.AdminHomePage" %>
+<html>
+<head><title>Administration</title></head>
+<body>
+<form id="Form1" method="post" runat="server">
+<asp:Image id="Image3" runat="server" AlternateText="MyMovies" />
+<asp:Label id="lblMasters" runat="server">Masters</asp:Label>
+<asp:Panel id="Panel1" runat="server">
+<asp:HyperLink id="HyperLink1" runat="server" NavigateUrl="AddNewProducer.aspx">Add Producer</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink2" runat="server" NavigateUrl="AddNewDirector.aspx">Add Director</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink3" runat="server" NavigateUrl="addNewActor.aspx">Add Actor</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink4" runat="server" NavigateUrl="AddNewMovies.aspx">Add Movie</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink5" runat="server" NavigateUrl="AddNewVideo.aspx">Add Video</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink6" runat="server" NavigateUrl="Producer1.aspx">Producers</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink7" runat="server" NavigateUrl="Customer.aspx">Customers</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink8" runat="server" NavigateUrl="Movies.aspx">Movies</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink9" runat="server" NavigateUrl="Video.aspx">Videos</asp:HyperLink><br>
+<asp:HyperLink id="HyperLink10" runat="server" NavigateUrl="ShowReports.aspx">Reports</asp:HyperLink>
+</asp:Panel>
+</form>
+</body>
+</html>
