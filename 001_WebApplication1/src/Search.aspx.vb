@@ -13,7 +13,7 @@ Public Class Search
     Protected WithEvents HyperLink4 As System.Web.UI.WebControls.HyperLink
     Protected WithEvents HyperLink1 As System.Web.UI.WebControls.HyperLink
     Protected WithEvents Panel1 As System.Web.UI.WebControls.Panel
-    Shared CartView As DataView = New DataView
+    Private CartView As DataView = New DataView
 
 #Region " Web Form Designer Generated Code "
 
@@ -49,6 +49,7 @@ Public Class Search
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
+        If Not Session("ShoppingCart") Is Nothing Then CartView = New DataView(Session("ShoppingCart"))
         If Session("UserLoggedIn") <> "Yes" Then
             lblCCNo.Text = ""
             lblValidUpTo.Text = ""
@@ -186,7 +187,7 @@ Public Class Search
 
         End If
         Dim MovId1, Format1, Movie1, video1 As String
-        Dim price1 As Integer
+        Dim price1 As Decimal
         MovId1 = e.Item.Cells(1).Text
         Format1 = e.Item.Cells(3).Text
         Dim strConnect As Object
@@ -359,14 +360,14 @@ Public Class Search
         Else
             Label2.Visible = False
             Dim strConnect As Object
-            Dim Cnt1 As Integer = 0
+            Dim Cnt1 As Decimal = 0
             NoItems = 0
             Dim OrderId1 As String
             Dim OrderId12 As String
             Dim o1 As Integer
             Dim VideoId, strSQL, CustomerId, Quantity As String
 
-            Dim Price1, Quantity1 As Integer
+            Dim Price1 As Decimal, Quantity1 As Integer
 
 
             For j = 0 To Count1 - 1
