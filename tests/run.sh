@@ -20,7 +20,7 @@ nginx -p "$root/001_WebApplication1" -c nginx.conf || exit 1
 Xvfb :97 -screen 0 1024x768x24 > /dev/null 2>&1 &
 export DISPLAY=:97 MONO_EVENTLOG_TYPE=local:$run/eventlog
 for i in $(seq 60); do
-    curl -s -o /dev/null -m 60 http://localhost/webapplication1/AdminHomePage.aspx && break
+    grep -q listening "$run/sqlserver.log" && curl -s -o /dev/null -m 60 http://localhost/webapplication1/AdminHomePage.aspx && break
     sleep 1
 done
 
