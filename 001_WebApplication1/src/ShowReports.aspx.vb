@@ -59,6 +59,8 @@ Public Class ShowReports
     Private Sub CmdSalesReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdSalesReport.Click
         Dim objDataSet As DataSet
         objDataSet = GetSalesReport()
+        ViewState("Report") = objDataSet
+        dgAccountDetails.CurrentPageIndex = 0
         ' With no DataMember set, the grid binds to the first table of the DataSet, which is the
         ' only one Fill creates here.
         dgAccountDetails.DataSource = objDataSet
@@ -68,6 +70,8 @@ Public Class ShowReports
     Private Sub CmdMoviesInDemand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdMoviesInDemand.Click
         Dim objDataSet As DataSet
         objDataSet = GetMoviesInDemand()
+        ViewState("Report") = objDataSet
+        dgAccountDetails.CurrentPageIndex = 0
         dgAccountDetails.DataSource = objDataSet
         dgAccountDetails.DataBind()
     End Sub
@@ -112,6 +116,8 @@ Public Class ShowReports
     Private Sub CmdFrequentCustDetails_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdFrequentCustDetails.Click
         Dim objDataSet As DataSet
         objDataSet = GetCustomerDetails()
+        ViewState("Report") = objDataSet
+        dgAccountDetails.CurrentPageIndex = 0
         dgAccountDetails.DataSource = objDataSet
         dgAccountDetails.DataBind()
     End Sub
@@ -119,6 +125,7 @@ Public Class ShowReports
     Private Sub dgAccountDetails_PageIndexChanged(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs) Handles dgAccountDetails.PageIndexChanged
         ' The page index is set before DataBind so the grid renders the page that was asked for.
         dgAccountDetails.CurrentPageIndex = e.NewPageIndex
+        dgAccountDetails.DataSource = ViewState("Report")
         dgAccountDetails.DataBind()
     End Sub
 End Class
