@@ -240,6 +240,7 @@ Partial Class Form1
         '
         'icoNotify
         '
+        Me.icoNotify.ContextMenu = Me.mnuConfigure
         Me.icoNotify.Text = "NotifyIcon1"
         Me.icoNotify.Visible = True
         '

@@ -18,6 +18,10 @@ Public Class Form1
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
+        ' Mono raises Load again each time ShowInTaskbar rebuilds the window, so the prefill runs once.
+        Static loaded As Boolean
+        If loaded Then Return Else loaded = True
+
         'prefill textfields with values
 
         txtSource.Text = "F:\Creative\Source\"
@@ -370,8 +374,8 @@ Public Class Form1
         Else
             'open the file with its default program
             Try
-                ' The summary opens with whatever program is registered for .xml.
-                System.Diagnostics.Process.Start(LinkLabel1.Tag)
+                ' The summary opens with whatever program is registered for .xml, through xdg-open.
+                System.Diagnostics.Process.Start("xdg-open", """" & LinkLabel1.Tag & """")
 
             Catch ex As Exception
 
