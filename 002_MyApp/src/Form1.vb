@@ -18,10 +18,6 @@ Public Class Form1
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        ' Mono raises Load again each time ShowInTaskbar rebuilds the window, so the prefill runs once.
-        Static loaded As Boolean
-        If loaded Then Return Else loaded = True
-
         'prefill textfields with values
 
         txtSource.Text = "F:\Creative\Source\"
@@ -93,7 +89,6 @@ Public Class Form1
         Me.icoNotify.Visible = True
         ' Hiding the form leaves the tray icon as the only way back, through its menu or a
         ' double-click.
-        Me.ShowInTaskbar = False
 
         'hide form
         Me.Hide()
@@ -145,10 +140,6 @@ Public Class Form1
         Me.icoNotify.Visible = True
 
         'show the form
-        ' ShowInTaskbar=True
-        Me.ShowInTaskbar = True
-
-        'show the form
         Me.Show()
 
     End Sub
@@ -156,9 +147,6 @@ Public Class Form1
     Private Sub icoNotify_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles icoNotify.DoubleClick
         'make the systray icon is invisible
         Me.icoNotify.Visible = False
-
-        'ShowInTaskbar=True
-        Me.ShowInTaskbar = True
 
         'show the form
         Me.Show()
