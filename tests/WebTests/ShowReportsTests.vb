@@ -10,33 +10,25 @@ Public Class ShowReportsTests
         Public ReadOnly RecentMovie, OldMovie, FiveOrders, SixOrders, RecentOrder As String
 
         Public Sub New()
-            RecentMovie = NextId("M", "MovID", "Movie")
-            Insert("insert into Movie values (@p0, 'Report Recent', 'D0001', 'P0001', 90, 'x', 'Drama', 2020)", RecentMovie)
-            OldMovie = NextId("M", "MovID", "Movie")
-            Insert("insert into Movie values (@p0, 'Report Old', 'D0001', 'P0001', 90, 'x', 'Drama', 2020)", OldMovie)
-            Dim recentVideo As String = NextId("V", "VideoID", "Video")
-            Insert("insert into Video values (@p0, @p1, 'DVD', 4.50)", recentVideo, RecentMovie)
-            Dim oldVideo As String = NextId("V", "VideoID", "Video")
-            Insert("insert into Video values (@p0, @p1, 'DVD', 2.00)", oldVideo, OldMovie)
-            FiveOrders = NextId("C", "CustID", "Customer")
-            Insert("insert into Customer values (@p0, 'Five', 'Fay', 'a', 'b', 'c', '1', '2', 'e', '1980-01-01', '4111', '2030-01-01')", FiveOrders)
-            SixOrders = NextId("C", "CustID", "Customer")
-            Insert("insert into Customer values (@p0, 'Six', 'Sid', 'a', 'b', 'c', '1', '2', 'e', '1980-01-01', '4111', '2030-01-01')", SixOrders)
+            RecentMovie = AddPagesTests.NextId("M", "MovID", "Movie")
+            PageClient.Scalar("insert into Movie values (@p0, 'Report Recent', 'D0001', 'P0001', 90, 'x', 'Drama', 2020)", RecentMovie)
+            OldMovie = AddPagesTests.NextId("M", "MovID", "Movie")
+            PageClient.Scalar("insert into Movie values (@p0, 'Report Old', 'D0001', 'P0001', 90, 'x', 'Drama', 2020)", OldMovie)
+            Dim recentVideo As String = AddPagesTests.NextId("V", "VideoID", "Video")
+            PageClient.Scalar("insert into Video values (@p0, @p1, 'DVD', 4.50)", recentVideo, RecentMovie)
+            Dim oldVideo As String = AddPagesTests.NextId("V", "VideoID", "Video")
+            PageClient.Scalar("insert into Video values (@p0, @p1, 'DVD', 2.00)", oldVideo, OldMovie)
+            FiveOrders = AddPagesTests.NextId("C", "CustID", "Customer")
+            PageClient.Scalar("insert into Customer values (@p0, 'Five', 'Fay', 'a', 'b', 'c', '1', '2', 'e', '1980-01-01', '4111', '2030-01-01')", FiveOrders)
+            SixOrders = AddPagesTests.NextId("C", "CustID", "Customer")
+            PageClient.Scalar("insert into Customer values (@p0, 'Six', 'Sid', 'a', 'b', 'c', '1', '2', 'e', '1980-01-01', '4111', '2030-01-01')", SixOrders)
             For i As Integer = 1 To 11
-                Dim order As String = NextId("O", "OrderID", "Orders")
+                Dim order As String = AddPagesTests.NextId("O", "OrderID", "Orders")
                 If i = 1 Then RecentOrder = order
                 ' The first order is this week's; the rest are a month old.
-                Insert("insert into Orders values (@p0, DateADD(day, @p1, GetDate()), @p2, 3, 13.50)", order, If(i = 1, -1, -30), If(i <= 5, FiveOrders, SixOrders))
-                Insert("insert into OrderDetail values (@p0, @p1, 3)", order, If(i = 1, recentVideo, oldVideo))
+                PageClient.Scalar("insert into Orders values (@p0, DateADD(day, @p1, GetDate()), @p2, 3, 13.50)", order, If(i = 1, -1, -30), If(i <= 5, FiveOrders, SixOrders))
+                PageClient.Scalar("insert into OrderDetail values (@p0, @p1, 3)", order, If(i = 1, recentVideo, oldVideo))
             Next
-        End Sub
-
-        Private Shared Function NextId(ByVal prefix As String, ByVal column As String, ByVal table As String) As String
-            Return prefix & CInt(PageClient.Scalar("Select IsNull(Max(convert(int,substring(" & column & ",2,4))),0)+1 from " & table)).ToString("0000")
-        End Function
-
-        Private Shared Sub Insert(ByVal sql As String, ByVal ParamArray values() As Object)
-            PageClient.Scalar(sql, values)
         End Sub
     End Class
 
