@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Builds everything, starts what the tests need (the SQL Server stand-in on a fresh database,
-# the site behind nginx on port 80, an X display), runs all tests under Mono, and stops it all.
+# the site behind nginx on port 80, an X display with a system tray), runs all tests under Mono,
+# and stops it all.
 set -u
 cd "$(dirname "$0")/.."
 root=$PWD
@@ -19,6 +20,10 @@ mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe "$run/Movies.db" 001_WebAppli
 nginx -p "$root/001_WebApplication1" -c nginx.conf || exit 1
 Xvfb :97 -screen 0 1024x768x24 > /dev/null 2>&1 &
 export DISPLAY=:97 MONO_EVENTLOG_TYPE=local:$run/eventlog
+mkdir -p "$run/eventlog/Application"
+# A system tray on the display, as on a desktop, so that MyApp's icon docks.
+for i in $(seq 50); do [ -S /tmp/.X11-unix/X97 ] && break; sleep 0.1; done
+trayer --edge top --align right --widthtype pixel --width 120 --heighttype pixel --height 32 > /dev/null 2>&1 &
 for i in $(seq 60); do
     grep -q listening "$run/sqlserver.log" && curl -s -o /dev/null -m 60 http://localhost/webapplication1/AdminHomePage.aspx && break
     sleep 1

@@ -131,6 +131,7 @@ Public Class Form1
 
     Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
         'exit application
+        Me.icoNotify.Visible = False
         Application.Exit()
     End Sub
 
@@ -155,6 +156,7 @@ Public Class Form1
 
     Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
         'exit the application
+        Me.icoNotify.Visible = False
         Application.Exit()
     End Sub
 

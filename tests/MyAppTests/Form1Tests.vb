@@ -97,14 +97,15 @@ Public Class Form1Tests
         Return GetType(MyApp.Form1).GetField(field, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form)
     End Function
 
-    ''' <summary>Runs the program's message loop and clicks once; true when the loop then ends by itself.</summary>
+    ''' <summary>Runs the program's message loop, docks the icon in the tray with OK and clicks; true when the
+    ''' loop then ends by itself and no icon is left in the tray for Mono's shutdown to tear down.</summary>
     Private Function EndsProgram(ByVal click As Action) As Boolean
         Dim ended As Boolean = True
-        form.TabControl1.SelectedTab = form.TabDest
         Dim clicker As New Timer With {.Interval = 100}
         Dim guard As New Timer With {.Interval = 10000}
         AddHandler clicker.Tick, Sub()
                                      clicker.Stop()
+                                     Start()
                                      click()
                                  End Sub
         AddHandler guard.Tick, Sub()
@@ -116,7 +117,7 @@ Public Class Form1Tests
         Application.Run(form)
         guard.Dispose()
         clicker.Dispose()
-        Return ended
+        Return ended AndAlso Not form.icoNotify.Visible
     End Function
 
     Private Shared Function Logged(ByVal message As String) As Boolean
@@ -281,6 +282,9 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ExitButtonEndsProgram()
-        Assert.True(EndsProgram(Sub() form.btnExit.PerformClick()))
+        Assert.True(EndsProgram(Sub()
+                                    form.icoNotify.ContextMenu.MenuItems(0).PerformClick()
+                                    form.btnExit.PerformClick()
+                                End Sub))
     End Sub
 End Class
