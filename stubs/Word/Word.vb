@@ -69,12 +69,9 @@ Public Class Range
     End Property
 
     ''' <summary>
-    ''' Unit 1 is a character; a negative count pulls the end back. Returns how far it moved.
+    ''' Unit 1 is a character; a negative count pulls the end back.
     ''' </summary>
-    Public Function MoveEnd(ByVal Unit As Integer, ByVal Count As Integer) As Integer
-        Dim newLength As Integer = Math.Max(0, Math.Min(whole.Length, length + Count))
-        Dim moved As Integer = newLength - length
-        length = newLength
-        Return moved
-    End Function
+    Public Sub MoveEnd(ByVal Unit As Integer, ByVal Count As Integer)
+        length = Math.Max(0, Math.Min(whole.Length, length + Count))
+    End Sub
 End Class

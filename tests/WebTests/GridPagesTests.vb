@@ -78,6 +78,7 @@ Public Class GridPagesTests
     Public Sub VideoListsPagesEditsUpdatesAndDeletesVideos()
         ListPageEditCancelUpdateDelete("Video.aspx", "Video", "VideoID", "insert into Video values (@p0, 'M0001', 'DVD', 1.50)", "Format", 4, "VHS")
     End Sub
+
     ''' <summary>How many cells of the grid hold an id with the prefix, such as O0001.</summary>
     Private Function Ids(ByVal prefix As String) As Integer
         Return System.Text.RegularExpressions.Regex.Matches(client.Html, "<td>" & prefix & "\d+</td>").Count
