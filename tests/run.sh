@@ -31,8 +31,11 @@ done
 
 runner=$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe
 passed=0; failed=0
-for tests in tests/MyAppTests/bin/Debug/net48/MyAppTests.dll tests/WebTests/bin/Debug/net48/WebTests.dll; do
-    mono "$runner" "$tests" -parallel none -noshadow | tee "$run/out.txt"
+# WebTests run without an AppDomain of their own: Debian's Mono 6.8 can hang unloading one while its
+# timer thread sorts timers. MyAppTests keep theirs, as MyApp reads its icons from its base folder.
+# A runner that hangs is stopped; without a summary, its run counts as a failure.
+for tests in "tests/MyAppTests/bin/Debug/net48/MyAppTests.dll" "tests/WebTests/bin/Debug/net48/WebTests.dll -noappdomain"; do
+    timeout -k 10 600 mono "$runner" $tests -parallel none -noshadow | tee "$run/out.txt"
     total=$(sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\).*/\1 \2 \3/p' "$run/out.txt" | tail -1)
     set -- ${total:-0 1 0}
     passed=$((passed + $1 - $3)); failed=$((failed + $2 + $3))
