@@ -170,9 +170,6 @@ Public Class Form1
         ' This source name must match the filter in btnRefresh_Click.
         evlg.Source = "MyApp"
 
-        'tell watcher not to raise events again until processing is over
-        watchDir.EnableRaisingEvents() = False
-
         'change icon status
         Me.icoNotify.Icon = m_Info
 
@@ -273,15 +270,12 @@ Public Class Form1
             ' Word is closed whether or not reading succeeded.
             appword.Quit()
 
-            'enable the watcher again for processing
-            watchDir.EnableRaisingEvents() = True
-
         End Try
 
         'move the file to the alternative location
         Dim blnMoveOK As Boolean = False
 
-        'keep trying to move the file unless it works
+        'keep trying to move the file while it is still in use
         While blnMoveOK = False
 
             Try
@@ -291,9 +285,19 @@ Public Class Form1
                 File.Move(e.FullPath, txtProcessedFile.Text & e.Name)
                 blnMoveOK = True
 
+            Catch ex As Exception When ex.HResult <> &H80070020
+
+                'retrying cannot help (anything but a sharing violation): report it and leave the file
+                Me.icoNotify.Icon = m_Error
+                Me.icoNotify.Text = "Error in " & e.Name
+                If optGenerateLog.Checked() = blnLogError Then
+                    evlg.WriteEntry(e.Name & ": " & ex.Message)
+                End If
+                Exit While
+
             Catch
 
-                'don't report errors
+                'the file is still in use: don't report, try again
 
             End Try
 

@@ -208,6 +208,35 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ReportAlreadyInProcessedFolderStaysWithErrorIconAndLog()
+        Dim name As String = Guid.NewGuid().ToString("N") & ".doc"
+        Start()
+        File.WriteAllText(done & name, "earlier")
+
+        Drop(name, "Sales", "Memo reference:W0042", "Total amount of sales: 10.00", "")
+
+        Assert.True(Pump(Function() form.icoNotify.Icon Is FormIcon("m_Error")))
+        Assert.True(Logged(name & ": "))
+        Assert.True(File.Exists(src & name))
+        Assert.Equal("earlier", File.ReadAllText(done & name))
+    End Sub
+
+    <Fact>
+    Public Sub ReportDroppedWhileAnotherIsHandledIsProcessedToo()
+        Start()
+        File.WriteAllText(Path.Combine(work, "second.doc"), "too short")
+        ' The second report moves in while the first, long one is being handled.
+        Dim dropper As New Threading.Thread(Sub()
+                                                Threading.SpinWait.SpinUntil(Function() form.icoNotify.Text = "Processed: first.doc", 10000)
+                                                File.Move(Path.Combine(work, "second.doc"), src & "second.doc")
+                                            End Sub)
+        dropper.Start()
+
+        Assert.True(Drop("first.doc", Enumerable.Repeat("Sales", 100000).ToArray()))
+        Assert.True(Pump(Function() File.Exists(done & "second.doc")))
+    End Sub
+
+    <Fact>
     Public Sub RefreshLogListsOnlyThisToolsEntries()
         Dim mine As String = "mine " & Guid.NewGuid().ToString("N")
         Dim other As String = "other " & Guid.NewGuid().ToString("N")
