@@ -39,8 +39,7 @@ Public Class AddNewMovies
         '
         'SqlConnection1
         '
-        Me.SqlConnection1.ConnectionString = "data source=localhost;initial catalog=Movies;persist security info=False;user id" & _
-        "=sa;workstation id=devbox.example;packet size=4096"
+        Me.SqlConnection1.ConnectionString = CStr(Application("strConnect"))
         '
         'SqlInsertCommand1
         '
@@ -136,8 +135,7 @@ Public Class AddNewMovies
             Return
         End If
 
-        ' These queries use the application-wide connection string, while SqlDataAdapter1 uses
-        ' SqlConnection1's own string.
+        ' These queries use the application-wide connection string, as SqlConnection1 does.
         Dim strConnect As Object = Application("strConnect")
         Dim Sql_Conn As SqlConnection = New SqlConnection(strConnect)
 

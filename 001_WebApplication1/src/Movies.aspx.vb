@@ -8,7 +8,7 @@ Imports System.Data.SqlClient
 
 Public Class Movies
     Inherits System.Web.UI.Page
-    Dim strConnectionString As String = "Server=localhost;Database=Movies;UID=sa;pwd=;"
+    Dim strConnectionString As String = System.Configuration.ConfigurationManager.AppSettings("strConnect")
         Dim sqlString As String
 
         Dim MyConnection As New SqlConnection(strConnectionString)
@@ -56,8 +56,7 @@ Public Class Movies
             '
             'SqlConnection1
             '
-            Me.SqlConnection1.ConnectionString = "data source=localhost;initial catalog=Movies;persist security info=False;user id" & _
-            "=sa;workstation id=devhost.example;packet size=4096"
+            Me.SqlConnection1.ConnectionString = CStr(Application("strConnect"))
             '
             'SqlInsertCommand1
             '

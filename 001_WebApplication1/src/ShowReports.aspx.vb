@@ -33,7 +33,7 @@ Public Class ShowReports
         Dim objAdapter As SqlClient.SqlDataAdapter
         Dim results As New DataSet
 
-        strConnection = "data source=localhost;initial catalog=Movies;persist security info=False;user id=sa;packet size=4096"
+        strConnection = Application("strConnect")
 
         'Sales report
         'Displays pertinent movie data and display sales per movie
@@ -82,7 +82,7 @@ Public Class ShowReports
         Dim objAdapter As SqlClient.SqlDataAdapter
         Dim results As New DataSet
 
-        strConnection = "data source=localhost;initial catalog=Movies;persist security info=False;user id=sa;packet size=4096"
+        strConnection = Application("strConnect")
 
         'Movies in demand, gets pertinent movie data (category, director, producer) of movies ordered in the last week
         Dim query As String = "SELECT a.MovID as [Movie ID], a.MovTitle as [Movie Title], b.FirstName as [First Name], c. Name, a.Category, a.ReleaseYear FROM Movie a, Director b, Producer c WHERE MovID IN (select movid from Video where videoid in (select OrderDetail.VideoID from Orders, OrderDetail WHERE OrderDate > DateADD(day, -7, GetDate()) AND Orders.OrderID = OrderDetail.OrderID GROUP BY VideoID )) AND a.DirID = b.DirID AND a.ProdID = c.ProdID"
@@ -100,7 +100,7 @@ Public Class ShowReports
         Dim objAdapter As SqlClient.SqlDataAdapter
         Dim results As New DataSet
 
-        strConnection = "data source=localhost;initial catalog=Movies;persist security info=False;user id=sa;packet size=4096"
+        strConnection = Application("strConnect")
         'Finds details of the most frequent buyers
         'Lists customers with more than five orders and shows details
         Dim query As String = "SELECT CustID as [Customer ID], FirstName as [First Name], LastName as [Last Name], Address, City, State, Zip, Phone, Email, DOB FROM Customer a WHERE ( (SELECT COUNT(*) FROM Orders WHERE a.CustID = Orders.CustID) > 5)"

@@ -33,9 +33,15 @@ Public Class ShowReportsTests
     End Class
 
     Private ReadOnly rows As ReportRows
+    Private ReadOnly page As WebApplication1.ShowReports
 
     Public Sub New(ByVal rows As ReportRows)
         Me.rows = rows
+        ' The page reads its connection string from the application state that the site hands it.
+        Dim state As System.Web.HttpApplicationState = New System.Web.HttpContext(New System.Web.HttpRequest("", PageClient.Site, ""), New System.Web.HttpResponse(IO.TextWriter.Null)).Application
+        state("strConnect") = PageClient.ConnectionString
+        page = New WebApplication1.ShowReports()
+        GetType(System.Web.UI.Page).GetField("_application", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(page, state)
     End Sub
 
     Private Shared Function Column(ByVal report As DataSet, ByVal name As String) As List(Of String)
@@ -48,7 +54,7 @@ Public Class ShowReportsTests
 
     <Fact>
     Public Sub SalesReportValuesEachOrderLineAtTheVideoPrice()
-        Dim report As DataSet = New WebApplication1.ShowReports().GetSalesReport()
+        Dim report As DataSet = page.GetSalesReport()
         Dim line As DataRow = report.Tables(0).Select("OrderID = '" & rows.RecentOrder & "'")(0)
         Assert.Equal(rows.RecentMovie, line("MovID"))
         Assert.Equal(13.5D, CDec(line("OrderValue")))
@@ -56,14 +62,14 @@ Public Class ShowReportsTests
 
     <Fact>
     Public Sub MoviesInDemandHoldOnlyMoviesOrderedInTheLastSevenDays()
-        Dim movies As List(Of String) = Column(New WebApplication1.ShowReports().GetMoviesInDemand(), "Movie ID")
+        Dim movies As List(Of String) = Column(page.GetMoviesInDemand(), "Movie ID")
         Assert.Contains(rows.RecentMovie, movies)
         Assert.DoesNotContain(rows.OldMovie, movies)
     End Sub
 
     <Fact>
     Public Sub FrequentCustomersHaveMoreThanFiveOrders()
-        Dim customers As List(Of String) = Column(New WebApplication1.ShowReports().GetCustomerDetails(), "Customer ID")
+        Dim customers As List(Of String) = Column(page.GetCustomerDetails(), "Customer ID")
         Assert.Contains(rows.SixOrders, customers)
         Assert.DoesNotContain(rows.FiveOrders, customers)
     End Sub
