@@ -71,8 +71,8 @@ Public Class AddNewDirector
 
             End While
 
-            ' The prefix is always D00 whatever the width of the number, so 13 becomes D0013.
-            NextDirId = "D" & "00" & NextDirId
+            ' The number is padded to four digits after the D, so 13 becomes D0013.
+            NextDirId = "D" & NextDirId.PadLeft(4, "0"c)
             ' Closing the connection also closes the reader, which must happen before the
             ' connection runs the insert.
             Con.Close()

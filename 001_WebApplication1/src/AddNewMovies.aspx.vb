@@ -199,8 +199,8 @@ Public Class AddNewMovies
             End While
 
             ' The highest MovID "M0012" gives 12 + 1 = 13, which becomes "M0013"; on an empty
-            ' table the result is "M001".
-            MovieId = "M00" & MovieId
+            ' table the result is "M0001".
+            MovieId = "M" & MovieId.PadLeft(4, "0"c)
 
             Sql_Connection.Close()
 

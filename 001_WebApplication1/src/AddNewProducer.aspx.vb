@@ -48,9 +48,9 @@ Public Class AddNewProducer
             While oDataReader.Read()
                 ProducerId = oDataReader.GetInt32(0).ToString()
             End While
-            ' The prefix is always P00, whatever the number's width, so 13 becomes P0013 and 3
-            ' becomes P003.
-            ProducerId = "P00" + ProducerId
+            ' The number is padded to four digits after the prefix, so 13 becomes P0013 and 100
+            ' becomes P0100.
+            ProducerId = "P" + ProducerId.PadLeft(4, "0"c)
             ' Closing the connection also ends the open reader, which must be gone before another
             ' command runs on this connection.
             oConn.Close()

@@ -64,7 +64,7 @@ Public Class AddNewVideo
             While oDataReader.Read()
                 VideoId = oDataReader.GetInt32(0).ToString()
             End While
-            VideoId = "V00" + VideoId
+            VideoId = "V" + VideoId.PadLeft(4, "0"c)
             ' Ends the reader so the insert can run on this connection.
             oConn.Close()
             ' Values follow the Video table's column order: code, movie, format, price.

@@ -75,8 +75,9 @@ Public Class AddNewActor
             While sqlReader.Read()
                 StrActorID = sqlReader.GetInt32(0).ToString
             End While
-            ' The new ID is "A00" plus the number, so 13 becomes A0013 and 1 becomes A001.
-            StrActorID = "A" + "00" & StrActorID
+            ' The new ID is "A" plus the number padded to four digits, so 13 becomes A0013 and 1
+            ' becomes A0001.
+            StrActorID = "A" + StrActorID.PadLeft(4, "0"c)
             ' Closing here releases the open reader, which would otherwise block a second command
             ' on this connection.
             dbConnection.Close()

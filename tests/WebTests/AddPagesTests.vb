@@ -3,9 +3,9 @@
 ''' posted back over HTTP as a person does.
 ''' </summary>
 Public Class AddPagesTests
-    ''' <summary>The id a page gives next: the prefix, "00" and one more than the highest number.</summary>
+    ''' <summary>The id a page gives next: the prefix and one more than the highest number, in four digits.</summary>
     Friend Shared Function NextId(ByVal prefix As String, ByVal column As String, ByVal table As String) As String
-        Return prefix & "00" & (CInt(PageClient.Scalar("Select IsNull(Max(convert(int,substring(" & column & ",2,4))),0) from " & table)) + 1)
+        Return prefix & (CInt(PageClient.Scalar("Select IsNull(Max(convert(int,substring(" & column & ",2,4))),0) from " & table)) + 1).ToString("0000")
     End Function
 
     Private Shared Function Submit(ByVal page As String, ByVal ParamArray fields() As String) As String
@@ -60,6 +60,20 @@ Public Class AddPagesTests
         Dim html As String = client.Post("cmbMovie", "M0002", "txtFormat", "Blu-ray", "txtPrice", "7.25", "CmdAddNewVideo", "Add Video")
         Assert.Equal("Video Added Successfully", Label(html, "lblError"))
         Assert.Equal(7.25D, CDec(PageClient.Scalar("select Price from Video where VideoID = @p0 and MovID = 'M0002' and Format = 'Blu-ray'", id)))
+    End Sub
+
+    ''' <summary>Past 99 the number keeps its four digits: after X0099 the page adds X0100, so X0101 comes next.</summary>
+    <Theory>
+    <InlineData("AddNewProducer.aspx", "Producer", "ProdID", "insert into Producer values (@p0, 'x')", "txtName", "x", "CmdAddNewProducer", "Add Producer")>
+    <InlineData("AddNewDirector.aspx", "Director", "DirID", "insert into Director values (@p0, 'x', 'x', '1970-01-01', 'x')", "txtDOB", "1970-05-01", "CmdAddNewDir", "Add Director")>
+    <InlineData("addNewActor.aspx", "Actor", "ActorID", "insert into Actor values (@p0, 'x', 'x', '1970-01-01', 'x')", "txtDOB", "1985-12-24", "CmdAddNewActor", "Add Actor")>
+    <InlineData("AddNewMovies.aspx", "Movie", "MovID", "insert into Movie values (@p0, 'x', 'D0001', 'P0001', 90, 'x', 'Drama', 2020)", "txtDuration", "99", "txtRelYear", "2001", "CmdAddNewMovies", "Add Movie")>
+    <InlineData("AddNewVideo.aspx", "Video", "VideoID", "insert into Video values (@p0, 'M0001', 'DVD', 1.50)", "txtPrice", "7.25", "CmdAddNewVideo", "Add Video")>
+    Public Sub PastNinetyNineTheNextIdKeepsFourDigits(ByVal page As String, ByVal table As String, ByVal column As String, ByVal insert As String, ByVal ParamArray fields() As String)
+        Dim prefix As String = column.Substring(0, 1)
+        PageClient.Scalar(insert, prefix & "0099")
+        Submit(page, fields)
+        Assert.Equal(prefix & "0101", NextId(prefix, column, table))
     End Sub
 
     <Theory>
