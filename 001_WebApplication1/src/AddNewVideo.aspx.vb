@@ -28,6 +28,11 @@ Public Class AddNewVideo
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
+        ' The list is bound only on the first request; on a postback it is kept from ViewState,
+        ' and rebinding here would reset the chosen movie before the click handler reads it.
+        If IsPostBack Then
+            Return
+        End If
         Dim strConnect
         strConnect = Application("strConnect")
         Dim oConn As New SqlConnection(strConnect)

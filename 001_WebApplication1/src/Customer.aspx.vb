@@ -310,7 +310,12 @@ Public Class Customer
         row.Zip = Zip
         row.Phone = Phone
         row.EMail = Email
-        row.DOB = CType(Dob, Date)
+        ' An empty box leaves the date of birth unknown, as the column allows.
+        If Dob = "" Then
+            row("DOB") = DBNull.Value
+        Else
+            row.DOB = CType(Dob, Date)
+        End If
         row.CreditCardNum = CreditCardNum
         row.CreditCardValidUpto = CType(CreditCardValidUpto, Date)
 

@@ -38,7 +38,7 @@
 <asp:CompareValidator id="CompareValidator2" runat="server" ControlToValidate="txtExpDate" Operator="GreaterThan" Type="Date" ErrorMessage="The card has expired">*</asp:CompareValidator><br>
 <asp:Button id="CmdCustDetails" runat="server" Text="Register" /><br>
 <asp:ValidationSummary id="ValidationSummary1" runat="server" />
-<asp:Label id="lblError" runat="server" Visible="False">The customer could not be created. Check the details entered.</asp:Label>
+<asp:Label id="lblError" runat="server" Visible="False" EnableViewState="False">The customer could not be created. Check the details entered.</asp:Label>
 </form>
 </body>
 </html>

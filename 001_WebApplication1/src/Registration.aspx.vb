@@ -250,8 +250,8 @@ Public Class Registration
             lblError.Text = "Customer Created Successfully. Customer Id is " + CustID
 
         Catch
-            ' On any failure, lblError is shown with the text it already holds, and no customer ID
-            ' is reported.
+            ' On any failure, lblError is shown with its failure text from the page, since it keeps no
+            ' earlier message between requests, and no customer ID is reported.
             objSqlConnection.Close()
             lblError.Visible = True
         End Try

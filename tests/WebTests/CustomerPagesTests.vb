@@ -13,9 +13,11 @@ Public Class CustomerPagesTests
         Return client.Post(fields.Concat({"__EVENTTARGET", target, "__EVENTARGUMENT", ""}).ToArray())
     End Function
 
-    Private Shared Function Register(ByVal dob As String) As String
-        Dim client As New PageClient()
-        client.Get("Registration.aspx")
+    Private Shared Function Register(ByVal dob As String, Optional ByVal client As PageClient = Nothing) As String
+        If client Is Nothing Then
+            client = New PageClient()
+            client.Get("Registration.aspx")
+        End If
         Return client.Post("txtFname", "Ann", "txtLName", "Lee", "txtAdd", "1 Main St", "txtCity", "Troy", "txtState", "NY", "txtZip", "12180", "txtPhone", "5185550000", "txtEMail", "ann@example.com", "txtDOB", dob, "txtCCNo", "4000000000000002", "txtExpDate", "2030-12-31", "CmdCustDetails", "Register")
     End Function
 
@@ -29,8 +31,12 @@ Public Class CustomerPagesTests
 
     <Fact>
     Public Sub RegistrationWithABadDateShowsTheErrorAndAddsNothing()
+        ' A customer registered just before, on the same page, leaves no stale success text.
+        Dim client As New PageClient()
+        client.Get("Registration.aspx")
+        Register("1985-02-03", client)
         Dim count As Integer = CInt(PageClient.Scalar("select count(*) from Customer"))
-        Assert.Equal("The customer could not be created. Check the details entered.", Label(Register("31/31/1985"), "lblError"))
+        Assert.Equal("The customer could not be created. Check the details entered.", Label(Register("31/31/1985", client), "lblError"))
         Assert.Equal(count, CInt(PageClient.Scalar("select count(*) from Customer")))
     End Sub
 

@@ -67,6 +67,8 @@ Public Class GridPagesTests
     <Fact>
     Public Sub CustomerListsPagesEditsUpdatesAndDeletesCustomers()
         ListPageEditCancelUpdateDelete("Customer.aspx", "Customer", "CustID", "insert into Customer values (@p0, 'Grid', 'Gail', '1 Road', 'Town', 'State', '12345', '5550100', 'g@example.com', '1980-01-02', '4111', '2030-01-31')", "City", 6, "Newtown")
+        ' An emptied date of birth is saved as unknown.
+        ListPageEditCancelUpdateDelete("Customer.aspx", "Customer", "CustID", "insert into Customer values (@p0, 'Grid', 'Gail', '1 Road', 'Town', 'State', '12345', '5550100', 'g@example.com', '1980-01-02', '4111', '2030-01-31')", "IsNull(DOB, '')", 11, "")
     End Sub
 
     <Fact>
