@@ -88,6 +88,10 @@ Public Class CustomerPagesTests
             Assert.Equal("Quantity should be a positive Numeric value", Label(Click(client, "Update", "", box, quantity), "Label2"))
         Next
         Assert.Matches("<td>" & video & "</td>.*<td>3</td>", Click(client, "Update", "", box, "3"))
+        ' A visitor in another session, not logged in, has a cart of their own, and it is empty.
+        Dim visitor As New PageClient()
+        visitor.Get("Search.aspx")
+        Assert.Equal("Select some Videos before placing an Order", Label(visitor.Post("CmdPlaceOrder", "Place Order"), "Label2"))
         Dim order As String = "O" & CInt(PageClient.Scalar("Select IsNull(Max(convert(int,substring(OrderID,2,4))),0)+1 from Orders")).ToString("0000")
         client.Post("CmdPlaceOrder", "Place Order")
         Assert.Equal("C0003", PageClient.Scalar("select CustID from Orders where OrderID = @p0 and TotalQtyOrdered = 3", order))
