@@ -286,11 +286,11 @@ Public Class Search
         Label2.Visible = False
         Dim DelMedia As String
 
-        DelMedia = (e.Item.Cells(2).Text)
+        DelMedia = (e.Item.Cells(4).Text)
 
         Cart = Session("ShoppingCart")
         CartView = New DataView(Cart)
-        CartView.RowFilter = "MovId='" & DelMedia & "'"
+        CartView.RowFilter = "VideoId='" & DelMedia & "'"
         If CartView.Count > 0 Then
             'Take the item information from the cart kept on the server
             Movie = CStr(CartView(0)("Movie"))
@@ -325,11 +325,11 @@ Public Class Search
 
         Dim DelMedia As String
         Dim NewRow1 As DataRow
-        DelMedia = (e.Item.Cells(2).Text)
+        DelMedia = (e.Item.Cells(4).Text)
 
         Cart = Session("ShoppingCart")
         CartView = New DataView(Cart)
-        CartView.RowFilter = "MovId='" & DelMedia & "'"
+        CartView.RowFilter = "VideoId='" & DelMedia & "'"
         If CartView.Count > 0 Then
             CartView.Delete(0)
         End If

@@ -79,6 +79,10 @@ Public Class CustomerPagesTests
         client.Post("txtCustID", "C0003", "btnLogin", "Login")
         client.Post("lstSearch", "Movie", "txtSearch", "Harbor", "CmdSearch", "Search")
         Dim video As String = System.Text.RegularExpressions.Regex.Match(Click(client, "Add to Cart", "<td>M0001</td><td>[^<]*</td><td>DVD</td>"), "<td>M0001</td><td>[^<]*</td><td>(V\d+)</td>").Groups(1).Value
+        ' The same movie on VHS is a cart line of its own, and is deleted alone.
+        Click(client, "Add to Cart", "<td>M0001</td><td>[^<]*</td><td>VHS</td>")
+        Assert.Contains("<td>" & video & "</td>", Click(client, "Delete", "<td>M0001</td><td>[^<]*</td><td>V0002</td>"))
+        Assert.DoesNotContain("<td>V0002</td>", client.Html)
         client.Post("lstSearch", "Movie", "txtSearch", "Night", "CmdSearch", "Search")
         Assert.Matches("<td>M0003</td><td>[^<]*</td><td>V\d", Click(client, "Add to Cart", "<td>M0003</td>"))
         Assert.DoesNotMatch("<td>M0003</td><td>[^<]*</td><td>V\d", Click(client, "Delete", "<td>M0003</td>"))
