@@ -203,11 +203,20 @@ Public Class Movies
             updateRow.MovTitle = txtTitle
             updateRow.DirID = txtDirId
             updateRow.ProdID = txtProdId
-            ' Empty or non-numeric text makes this conversion throw; ReleaseYear does the same.
-            updateRow.Duration = CType(txtDuration, Integer)
+            ' An empty box leaves the duration unknown, as the column allows; other non-numeric
+            ' text makes this conversion throw. ReleaseYear does the same.
+            If txtDuration = "" Then
+                updateRow("Duration") = DBNull.Value
+            Else
+                updateRow.Duration = CType(txtDuration, Integer)
+            End If
             updateRow.Description = txtDescription
             updateRow.Category = txtCategory
-            updateRow.ReleaseYear = CType(txtYear, Integer)
+            If txtYear = "" Then
+                updateRow("ReleaseYear") = DBNull.Value
+            Else
+                updateRow.ReleaseYear = CType(txtYear, Integer)
+            End If
 
             ' Update(DataSet) writes the default "Table", which the mapping routes to Movie. The
             ' WHERE clause compares the original values, so a row changed elsewhere matches

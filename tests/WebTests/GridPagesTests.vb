@@ -74,6 +74,8 @@ Public Class GridPagesTests
     <Fact>
     Public Sub MoviesListsPagesEditsUpdatesAndDeletesMovies()
         ListPageEditCancelUpdateDelete("Movies.aspx", "Movie", "MovID", "insert into Movie values (@p0, 'Grid Movie', 'D0001', 'P0001', 90, 'x', 'Drama', 2020)", "MovTitle", 3, "Renamed Movie")
+        ' An emptied duration is saved as unknown.
+        ListPageEditCancelUpdateDelete("Movies.aspx", "Movie", "MovID", "insert into Movie values (@p0, 'Grid Movie', 'D0001', 'P0001', 90, 'x', 'Drama', 2020)", "IsNull(Duration, '')", 6, "")
     End Sub
 
     <Fact>
