@@ -2,6 +2,7 @@ Imports System.Data
 Imports System.Data.SqlClient
 Public Class AddNewDirector
     Inherits System.Web.UI.Page
+    Private Shared ReadOnly NextIdLock As New Object
 
 #Region " Web Form Designer Generated Code "
 
@@ -56,54 +57,58 @@ Public Class AddNewDirector
 
             'Next director Id
             lblError.Visible = False
-            Con.Open()
+            ' One request at a time reads the highest number and inserts the next one, so requests at
+            ' the same moment get different IDs.
+            SyncLock NextIdLock
+                Con.Open()
 
-            ' Takes up to four characters after the first of each DirID as an integer and adds
-            ' one. IsNull makes the first code 1 on an empty table. For example, a highest code of
-            ' D0012 gives 13.
-            Dim SelCommand As New SqlCommand("Select IsNull(Max(convert(int,substring(DirID,2,4))),0)+1 as DirId from Director", Con)
+                ' Takes up to four characters after the first of each DirID as an integer and adds
+                ' one. IsNull makes the first code 1 on an empty table. For example, a highest code of
+                ' D0012 gives 13.
+                Dim SelCommand As New SqlCommand("Select IsNull(Max(convert(int,substring(DirID,2,4))),0)+1 as DirId from Director", Con)
 
-            Dim SelReader As SqlDataReader = SelCommand.ExecuteReader(CommandBehavior.SingleRow)
+                Dim SelReader As SqlDataReader = SelCommand.ExecuteReader(CommandBehavior.SingleRow)
 
-            ' The aggregate always returns exactly one row, so this loop runs once.
-            While SelReader.Read
-                NextDirId = SelReader.GetInt32(0).ToString
+                ' The aggregate always returns exactly one row, so this loop runs once.
+                While SelReader.Read
+                    NextDirId = SelReader.GetInt32(0).ToString
 
-            End While
+                End While
 
-            ' The number is padded to four digits after the D, so 13 becomes D0013.
-            NextDirId = "D" & NextDirId.PadLeft(4, "0"c)
-            ' Closing the connection also closes the reader, which must happen before the
-            ' connection runs the insert.
-            Con.Close()
-
-
-            ' There is no column list, so the values must match the column order of Director.
-            Dim lstrSql As String = "insert into Director values (@DirId, @FirstName,@LastName,@DOB,@BackGround);"
-            Con.Open()
-
-            Dim iCmd As New SqlCommand(lstrSql, Con)
-
-            iCmd.Parameters.Add(New SqlParameter("@DirId", SqlDbType.VarChar, 11))
-            iCmd.Parameters("@DirId").Value = CType(NextDirId, String)
-
-            iCmd.Parameters.Add(New SqlParameter("@FirstName", SqlDbType.VarChar, 40))
-            iCmd.Parameters("@FirstName").Value = CType(txtFName.Text, String)
-
-            iCmd.Parameters.Add(New SqlParameter("@LastName", SqlDbType.VarChar, 40))
-            iCmd.Parameters("@LastName").Value = CType(txtLName.Text, String)
-
-            iCmd.Parameters.Add(New SqlParameter("@DOB", SqlDbType.DateTime, 8))
-            ' The date of birth goes in as text and is converted when the command runs. Text that
-            ' is not a date fails there and ends in the Catch.
-            iCmd.Parameters("@DOB").Value = CType(txtDOB.Text, String)
-
-            iCmd.Parameters.Add(New SqlParameter("@BackGround", SqlDbType.VarChar, 255))
-            iCmd.Parameters("@BackGround").Value = CType(txtBGround.Text, String)
+                ' The number is padded to four digits after the D, so 13 becomes D0013.
+                NextDirId = "D" & NextDirId.PadLeft(4, "0"c)
+                ' Closing the connection also closes the reader, which must happen before the
+                ' connection runs the insert.
+                Con.Close()
 
 
-            iCmd.ExecuteNonQuery()
-            iCmd.Connection.Close()
+                ' There is no column list, so the values must match the column order of Director.
+                Dim lstrSql As String = "insert into Director values (@DirId, @FirstName,@LastName,@DOB,@BackGround);"
+                Con.Open()
+
+                Dim iCmd As New SqlCommand(lstrSql, Con)
+
+                iCmd.Parameters.Add(New SqlParameter("@DirId", SqlDbType.VarChar, 11))
+                iCmd.Parameters("@DirId").Value = CType(NextDirId, String)
+
+                iCmd.Parameters.Add(New SqlParameter("@FirstName", SqlDbType.VarChar, 40))
+                iCmd.Parameters("@FirstName").Value = CType(txtFName.Text, String)
+
+                iCmd.Parameters.Add(New SqlParameter("@LastName", SqlDbType.VarChar, 40))
+                iCmd.Parameters("@LastName").Value = CType(txtLName.Text, String)
+
+                iCmd.Parameters.Add(New SqlParameter("@DOB", SqlDbType.DateTime, 8))
+                ' The date of birth goes in as text and is converted when the command runs. Text that
+                ' is not a date fails there and ends in the Catch.
+                iCmd.Parameters("@DOB").Value = CType(txtDOB.Text, String)
+
+                iCmd.Parameters.Add(New SqlParameter("@BackGround", SqlDbType.VarChar, 255))
+                iCmd.Parameters("@BackGround").Value = CType(txtBGround.Text, String)
+
+
+                iCmd.ExecuteNonQuery()
+                iCmd.Connection.Close()
+            End SyncLock
             lblError.Visible = True
             lblError.Text = "Director Added Successfully"
         Catch objExp As Exception

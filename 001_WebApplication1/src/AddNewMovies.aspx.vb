@@ -7,6 +7,7 @@ Imports System.Data
 ''' </summary>
 Public Class AddNewMovies
     Inherits System.Web.UI.Page
+    Private Shared ReadOnly NextIdLock As New Object
 
 #Region " Web Form Designer Generated Code "
 
@@ -184,70 +185,74 @@ Public Class AddNewMovies
 
             ' Hides any error left from an earlier click before this attempt starts.
             Label8.Visible = False
-            Sql_Connection.Open()
+            ' One request at a time reads the highest number and inserts the next one, so requests at
+            ' the same moment get different IDs.
+            SyncLock NextIdLock
+                Sql_Connection.Open()
 
-            ' Takes characters 2 to 5 of each MovID as a number and adds one; an empty Movie table
-            ' gives 0 + 1 = 1. Every MovID must have digits there, or the convert fails and no
-            ' insert runs.
-            Sql_Command = New SqlCommand("Select IsNull(Max(convert(int,substring(MovID,2,4))),0)+1 as MovieId from Movie", Sql_Connection)
-            Sql_DataReader = Sql_Command.ExecuteReader(CommandBehavior.SingleRow)
+                ' Takes characters 2 to 5 of each MovID as a number and adds one; an empty Movie table
+                ' gives 0 + 1 = 1. Every MovID must have digits there, or the convert fails and no
+                ' insert runs.
+                Sql_Command = New SqlCommand("Select IsNull(Max(convert(int,substring(MovID,2,4))),0)+1 as MovieId from Movie", Sql_Connection)
+                Sql_DataReader = Sql_Command.ExecuteReader(CommandBehavior.SingleRow)
 
 
-            ' The aggregate always returns exactly one row, so this loop runs once.
-            While Sql_DataReader.Read()
-                MovieId = Sql_DataReader.GetInt32(0).ToString()
-            End While
+                ' The aggregate always returns exactly one row, so this loop runs once.
+                While Sql_DataReader.Read()
+                    MovieId = Sql_DataReader.GetInt32(0).ToString()
+                End While
 
-            ' The highest MovID "M0012" gives 12 + 1 = 13, which becomes "M0013"; on an empty
-            ' table the result is "M0001".
-            MovieId = "M" & MovieId.PadLeft(4, "0"c)
+                ' The highest MovID "M0012" gives 12 + 1 = 13, which becomes "M0013"; on an empty
+                ' table the result is "M0001".
+                MovieId = "M" & MovieId.PadLeft(4, "0"c)
 
-            Sql_Connection.Close()
+                Sql_Connection.Close()
 
-            ' No column list is given, so the values must stay in the same order as the Movie
-            ' table's columns.
-            Sql_Commandstring = "insert into Movie values (@MovieId, @MovTitle, @DirId,@ProdId,@Duration,@Description,@Category,@ReleaseYear);"
-            Sql_Connection.Open()
+                ' No column list is given, so the values must stay in the same order as the Movie
+                ' table's columns.
+                Sql_Commandstring = "insert into Movie values (@MovieId, @MovTitle, @DirId,@ProdId,@Duration,@Description,@Category,@ReleaseYear);"
+                Sql_Connection.Open()
 
-            Sql_Command = New SqlCommand(Sql_Commandstring, Sql_Connection)
+                Sql_Command = New SqlCommand(Sql_Commandstring, Sql_Connection)
 
-            prmMovieId = New SqlParameter("@MovieId", SqlDbType.VarChar, 11)
-            prmMovieId.Value = MovieId
-            Sql_Command.Parameters.Add(prmMovieId)
+                prmMovieId = New SqlParameter("@MovieId", SqlDbType.VarChar, 11)
+                prmMovieId.Value = MovieId
+                Sql_Command.Parameters.Add(prmMovieId)
 
-            prmMovieTitle = New SqlParameter("@MovTitle", SqlDbType.VarChar, 40)
-            prmMovieTitle.Value = txtMovie.Text
-            Sql_Command.Parameters.Add(prmMovieTitle)
+                prmMovieTitle = New SqlParameter("@MovTitle", SqlDbType.VarChar, 40)
+                prmMovieTitle.Value = txtMovie.Text
+                Sql_Command.Parameters.Add(prmMovieTitle)
 
-            prmDirId = New SqlParameter("@DirId", SqlDbType.VarChar, 20)
-            ' SelectedItem is Nothing when the list has no rows, which throws and is reported in
-            ' Label8.
-            prmDirId.Value = cmbDirector.SelectedItem.Value
-            Sql_Command.Parameters.Add(prmDirId)
+                prmDirId = New SqlParameter("@DirId", SqlDbType.VarChar, 20)
+                ' SelectedItem is Nothing when the list has no rows, which throws and is reported in
+                ' Label8.
+                prmDirId.Value = cmbDirector.SelectedItem.Value
+                Sql_Command.Parameters.Add(prmDirId)
 
-            prmProdId = New SqlParameter("@ProdId", SqlDbType.VarChar, 20)
-            prmProdId.Value = cmbProducer.SelectedItem.Value
-            Sql_Command.Parameters.Add(prmProdId)
+                prmProdId = New SqlParameter("@ProdId", SqlDbType.VarChar, 20)
+                prmProdId.Value = cmbProducer.SelectedItem.Value
+                Sql_Command.Parameters.Add(prmProdId)
 
-            prmDuration = New SqlParameter("@Duration", SqlDbType.Int, 4)
-            ' The text is converted to an int only when the command runs, so empty or non-numeric
-            ' text throws there and is reported in Label8.
-            prmDuration.Value = txtDuration.Text
-            Sql_Command.Parameters.Add(prmDuration)
+                prmDuration = New SqlParameter("@Duration", SqlDbType.Int, 4)
+                ' The text is converted to an int only when the command runs, so empty or non-numeric
+                ' text throws there and is reported in Label8.
+                prmDuration.Value = txtDuration.Text
+                Sql_Command.Parameters.Add(prmDuration)
 
-            prmDescription = New SqlParameter("@Description", SqlDbType.VarChar, 40)
-            prmDescription.Value = txtDesc.Text
-            Sql_Command.Parameters.Add(prmDescription)
+                prmDescription = New SqlParameter("@Description", SqlDbType.VarChar, 40)
+                prmDescription.Value = txtDesc.Text
+                Sql_Command.Parameters.Add(prmDescription)
 
-            prmCategory = New SqlParameter("@Category", SqlDbType.VarChar, 40)
-            prmCategory.Value = txtCat.Text
-            Sql_Command.Parameters.Add(prmCategory)
+                prmCategory = New SqlParameter("@Category", SqlDbType.VarChar, 40)
+                prmCategory.Value = txtCat.Text
+                Sql_Command.Parameters.Add(prmCategory)
 
-            prmReleaseYear = New SqlParameter("@ReleaseYear", SqlDbType.Int, 4)
-            prmReleaseYear.Value = txtRelYear.Text
-            Sql_Command.Parameters.Add(prmReleaseYear)
+                prmReleaseYear = New SqlParameter("@ReleaseYear", SqlDbType.Int, 4)
+                prmReleaseYear.Value = txtRelYear.Text
+                Sql_Command.Parameters.Add(prmReleaseYear)
 
-            Sql_Command.ExecuteNonQuery()
+                Sql_Command.ExecuteNonQuery()
+            End SyncLock
 
             Sql_Command.Connection.Close()
 

@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 
 Public Class AddNewProducer
     Inherits System.Web.UI.Page
+    Private Shared ReadOnly NextIdLock As New Object
 
 #Region " Web Form Designer Generated Code "
 
@@ -40,29 +41,33 @@ Public Class AddNewProducer
         Dim oConn As New SqlConnection(strConnect)
         Try
             lblError.Visible = False
-            oConn.Open()
-            ' Reads the four characters after the one-letter prefix as a number and adds one. An
-            ' empty table gives 1. If the highest ProdID is P0012, this yields 13.
-            oCmd = New SqlCommand("Select IsNull(Max(convert(int,substring(ProdID,2,4))),0)+1 as ProducerId from Producer", oConn)
-            oDataReader = oCmd.ExecuteReader(CommandBehavior.SingleRow)
-            While oDataReader.Read()
-                ProducerId = oDataReader.GetInt32(0).ToString()
-            End While
-            ' The number is padded to four digits after the prefix, so 13 becomes P0013 and 100
-            ' becomes P0100.
-            ProducerId = "P" + ProducerId.PadLeft(4, "0"c)
-            ' Closing the connection also ends the open reader, which must be gone before another
-            ' command runs on this connection.
-            oConn.Close()
-            ' Values go in the table's column order: code, then name.
-            strQuery = "insert into Producer values (@ProdId, @Name);"
-            oConn.Open()
-            oCmd = New SqlCommand(strQuery, oConn)
-            oCmd.Parameters.Add(New SqlParameter("@ProdId", SqlDbType.VarChar, 11))
-            oCmd.Parameters("@ProdId").Value = ProducerId
-            oCmd.Parameters.Add(New SqlParameter("@Name", SqlDbType.VarChar, 40))
-            oCmd.Parameters("@Name").Value = txtName.Text
-            oCmd.ExecuteNonQuery()
+            ' One request at a time reads the highest number and inserts the next one, so requests at
+            ' the same moment get different IDs.
+            SyncLock NextIdLock
+                oConn.Open()
+                ' Reads the four characters after the one-letter prefix as a number and adds one. An
+                ' empty table gives 1. If the highest ProdID is P0012, this yields 13.
+                oCmd = New SqlCommand("Select IsNull(Max(convert(int,substring(ProdID,2,4))),0)+1 as ProducerId from Producer", oConn)
+                oDataReader = oCmd.ExecuteReader(CommandBehavior.SingleRow)
+                While oDataReader.Read()
+                    ProducerId = oDataReader.GetInt32(0).ToString()
+                End While
+                ' The number is padded to four digits after the prefix, so 13 becomes P0013 and 100
+                ' becomes P0100.
+                ProducerId = "P" + ProducerId.PadLeft(4, "0"c)
+                ' Closing the connection also ends the open reader, which must be gone before another
+                ' command runs on this connection.
+                oConn.Close()
+                ' Values go in the table's column order: code, then name.
+                strQuery = "insert into Producer values (@ProdId, @Name);"
+                oConn.Open()
+                oCmd = New SqlCommand(strQuery, oConn)
+                oCmd.Parameters.Add(New SqlParameter("@ProdId", SqlDbType.VarChar, 11))
+                oCmd.Parameters("@ProdId").Value = ProducerId
+                oCmd.Parameters.Add(New SqlParameter("@Name", SqlDbType.VarChar, 40))
+                oCmd.Parameters("@Name").Value = txtName.Text
+                oCmd.ExecuteNonQuery()
+            End SyncLock
             oCmd.Connection.Close()
             lblError.Visible = True
             lblError.Text = "Producer Added Successfully"

@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 
 Public Class AddNewVideo
     Inherits System.Web.UI.Page
+    Private Shared ReadOnly NextIdLock As New Object
 
 #Region " Web Form Designer Generated Code "
 
@@ -61,34 +62,38 @@ Public Class AddNewVideo
 
         Try
             lblError.Visible = False
-            oConn.Open()
-            ' Same scheme as producer codes: the four characters after the prefix, plus one, or 1
-            ' for an empty table. A highest VideoID of V0041 gives 42, stored as V0042.
-            oCmd = New SqlCommand("Select IsNull(Max(convert(int,substring(VideoID,2,4))),0)+1 as VideoId from Video", oConn)
-            oDataReader = oCmd.ExecuteReader(CommandBehavior.SingleRow)
-            While oDataReader.Read()
-                VideoId = oDataReader.GetInt32(0).ToString()
-            End While
-            VideoId = "V" + VideoId.PadLeft(4, "0"c)
-            ' Ends the reader so the insert can run on this connection.
-            oConn.Close()
-            ' Values follow the Video table's column order: code, movie, format, price.
-            strQuery = "insert into Video values (@VideoId, @MovId,@Format,@Price);"
-            oConn.Open()
-            oCmd = New SqlCommand(strQuery, oConn)
-            oCmd.Parameters.Add(New SqlParameter("@VideoId", SqlDbType.VarChar, 11))
-            oCmd.Parameters("@VideoId").Value = VideoId
-            oCmd.Parameters.Add(New SqlParameter("@MovId", SqlDbType.VarChar, 40))
-            ' With no movies listed, SelectedItem is Nothing, and this throws into the catch
-            ' below.
-            oCmd.Parameters("@MovId").Value = cmbMovie.SelectedItem.Value
-            oCmd.Parameters.Add(New SqlParameter("@Format", SqlDbType.VarChar, 40))
-            oCmd.Parameters("@Format").Value = txtFormat.Text
-            oCmd.Parameters.Add(New SqlParameter("@Price", SqlDbType.Money, 8))
-            ' The text is converted to money only when the command runs. Text that does not
-            ' convert ends up in the catch.
-            oCmd.Parameters("@Price").Value = txtPrice.Text
-            oCmd.ExecuteNonQuery()
+            ' One request at a time reads the highest number and inserts the next one, so requests at
+            ' the same moment get different IDs.
+            SyncLock NextIdLock
+                oConn.Open()
+                ' Same scheme as producer codes: the four characters after the prefix, plus one, or 1
+                ' for an empty table. A highest VideoID of V0041 gives 42, stored as V0042.
+                oCmd = New SqlCommand("Select IsNull(Max(convert(int,substring(VideoID,2,4))),0)+1 as VideoId from Video", oConn)
+                oDataReader = oCmd.ExecuteReader(CommandBehavior.SingleRow)
+                While oDataReader.Read()
+                    VideoId = oDataReader.GetInt32(0).ToString()
+                End While
+                VideoId = "V" + VideoId.PadLeft(4, "0"c)
+                ' Ends the reader so the insert can run on this connection.
+                oConn.Close()
+                ' Values follow the Video table's column order: code, movie, format, price.
+                strQuery = "insert into Video values (@VideoId, @MovId,@Format,@Price);"
+                oConn.Open()
+                oCmd = New SqlCommand(strQuery, oConn)
+                oCmd.Parameters.Add(New SqlParameter("@VideoId", SqlDbType.VarChar, 11))
+                oCmd.Parameters("@VideoId").Value = VideoId
+                oCmd.Parameters.Add(New SqlParameter("@MovId", SqlDbType.VarChar, 40))
+                ' With no movies listed, SelectedItem is Nothing, and this throws into the catch
+                ' below.
+                oCmd.Parameters("@MovId").Value = cmbMovie.SelectedItem.Value
+                oCmd.Parameters.Add(New SqlParameter("@Format", SqlDbType.VarChar, 40))
+                oCmd.Parameters("@Format").Value = txtFormat.Text
+                oCmd.Parameters.Add(New SqlParameter("@Price", SqlDbType.Money, 8))
+                ' The text is converted to money only when the command runs. Text that does not
+                ' convert ends up in the catch.
+                oCmd.Parameters("@Price").Value = txtPrice.Text
+                oCmd.ExecuteNonQuery()
+            End SyncLock
             oCmd.Connection.Close()
             lblError.Visible = True
             lblError.Text = "Video Added Successfully"

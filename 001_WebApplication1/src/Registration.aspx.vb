@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 
 Public Class Registration
     Inherits System.Web.UI.Page
+    Private Shared ReadOnly NextIdLock As New Object
 
     Protected WithEvents txtAdd As System.Web.UI.WebControls.TextBox
     Protected WithEvents txtPhone As System.Web.UI.WebControls.TextBox
@@ -184,66 +185,70 @@ Public Class Registration
         Try
             ' Hides any message left from an earlier postback.
             lblError.Visible = False
-            objSqlConnection.Open()
-            ' Digits two to five of each CustID are read as a number, and the highest is taken
-            ' plus one. An empty table gives 0 + 1 = 1, and a highest ID of "C0042" gives 43.
-            objCmd = New SqlCommand("Select IsNull(Max(convert(int,substring(CustID,2,4))),0)+1 as CustId from Customer", objSqlConnection)
-            Dim myReader As SqlDataReader = objCmd.ExecuteReader(CommandBehavior.SingleRow)
-            ' The aggregate always returns exactly one row, so this loop runs once.
-            While myReader.Read()
-                CustID = myReader.GetInt32(0).ToString()
-            End While
-            ' The number is kept in temp so that CustID can be rebuilt with the "C" prefix.
-            Dim temp As String = CustID
-            CustID = "C"
-            ' Zero-pad to four digits: 7 becomes "C0007", 43 becomes "C0043" and 1234 becomes
-            ' "C1234". Numbers of five or more digits are appended unpadded.
-            If temp.Length() = 1 Then
-                CustID = CustID & "000"
-            ElseIf temp.Length() = 2 Then
-                CustID = CustID & "00"
-            ElseIf temp.Length() = 3 Then
-                CustID = CustID & "0"
-            End If
-            CustID = CustID & temp
-            ' Closing the connection also ends the open reader, which is not closed separately.
-            ' The connection has to be free of the reader before it can run another command.
-            objSqlConnection.Close()
-            ' The VALUES list has no column names, so it must match the Customer table's column
-            ' order exactly, with LastName before FirstName.
-            insertQuery = "insert into Customer values (@CustId, @LastName,@FirstName,@Address,@City,@State,@Zip,@Phone,@Email,@DOB,@CreditCardNum,@CreditCardValidUpto);"
-            objSqlConnection.Open()
-            insertCmd = New SqlCommand(insertQuery, objSqlConnection)
+            ' One request at a time reads the highest number and inserts the next one, so requests at
+            ' the same moment get different IDs.
+            SyncLock NextIdLock
+                objSqlConnection.Open()
+                ' Digits two to five of each CustID are read as a number, and the highest is taken
+                ' plus one. An empty table gives 0 + 1 = 1, and a highest ID of "C0042" gives 43.
+                objCmd = New SqlCommand("Select IsNull(Max(convert(int,substring(CustID,2,4))),0)+1 as CustId from Customer", objSqlConnection)
+                Dim myReader As SqlDataReader = objCmd.ExecuteReader(CommandBehavior.SingleRow)
+                ' The aggregate always returns exactly one row, so this loop runs once.
+                While myReader.Read()
+                    CustID = myReader.GetInt32(0).ToString()
+                End While
+                ' The number is kept in temp so that CustID can be rebuilt with the "C" prefix.
+                Dim temp As String = CustID
+                CustID = "C"
+                ' Zero-pad to four digits: 7 becomes "C0007", 43 becomes "C0043" and 1234 becomes
+                ' "C1234". Numbers of five or more digits are appended unpadded.
+                If temp.Length() = 1 Then
+                    CustID = CustID & "000"
+                ElseIf temp.Length() = 2 Then
+                    CustID = CustID & "00"
+                ElseIf temp.Length() = 3 Then
+                    CustID = CustID & "0"
+                End If
+                CustID = CustID & temp
+                ' Closing the connection also ends the open reader, which is not closed separately.
+                ' The connection has to be free of the reader before it can run another command.
+                objSqlConnection.Close()
+                ' The VALUES list has no column names, so it must match the Customer table's column
+                ' order exactly, with LastName before FirstName.
+                insertQuery = "insert into Customer values (@CustId, @LastName,@FirstName,@Address,@City,@State,@Zip,@Phone,@Email,@DOB,@CreditCardNum,@CreditCardValidUpto);"
+                objSqlConnection.Open()
+                insertCmd = New SqlCommand(insertQuery, objSqlConnection)
 
-            insertCmd.Parameters.Add(New SqlParameter("@CustId", SqlDbType.VarChar, 11))
-            insertCmd.Parameters.Add(New SqlParameter("@LastName", SqlDbType.VarChar, 50))
-            insertCmd.Parameters.Add(New SqlParameter("@FirstName", SqlDbType.VarChar, 50))
-            insertCmd.Parameters.Add(New SqlParameter("@Address", SqlDbType.VarChar, 25))
-            insertCmd.Parameters.Add(New SqlParameter("@City", SqlDbType.VarChar, 25))
-            insertCmd.Parameters.Add(New SqlParameter("@State", SqlDbType.VarChar, 15))
-            insertCmd.Parameters.Add(New SqlParameter("@Zip", SqlDbType.VarChar, 7))
-            insertCmd.Parameters.Add(New SqlParameter("@Phone", SqlDbType.VarChar, 10))
-            insertCmd.Parameters.Add(New SqlParameter("@Email", SqlDbType.VarChar, 50))
-            insertCmd.Parameters.Add(New SqlParameter("@DOB", SqlDbType.DateTime, 8))
-            insertCmd.Parameters.Add(New SqlParameter("@CreditCardNum", SqlDbType.VarChar, 16))
-            insertCmd.Parameters.Add(New SqlParameter("@CreditCardValidUpto", SqlDbType.DateTime, 8))
+                insertCmd.Parameters.Add(New SqlParameter("@CustId", SqlDbType.VarChar, 11))
+                insertCmd.Parameters.Add(New SqlParameter("@LastName", SqlDbType.VarChar, 50))
+                insertCmd.Parameters.Add(New SqlParameter("@FirstName", SqlDbType.VarChar, 50))
+                insertCmd.Parameters.Add(New SqlParameter("@Address", SqlDbType.VarChar, 25))
+                insertCmd.Parameters.Add(New SqlParameter("@City", SqlDbType.VarChar, 25))
+                insertCmd.Parameters.Add(New SqlParameter("@State", SqlDbType.VarChar, 15))
+                insertCmd.Parameters.Add(New SqlParameter("@Zip", SqlDbType.VarChar, 7))
+                insertCmd.Parameters.Add(New SqlParameter("@Phone", SqlDbType.VarChar, 10))
+                insertCmd.Parameters.Add(New SqlParameter("@Email", SqlDbType.VarChar, 50))
+                insertCmd.Parameters.Add(New SqlParameter("@DOB", SqlDbType.DateTime, 8))
+                insertCmd.Parameters.Add(New SqlParameter("@CreditCardNum", SqlDbType.VarChar, 16))
+                insertCmd.Parameters.Add(New SqlParameter("@CreditCardValidUpto", SqlDbType.DateTime, 8))
 
-            insertCmd.Parameters.Item("@CustId").Value = CustID
-            insertCmd.Parameters.Item("@FirstName").Value = txtFname.Text
-            insertCmd.Parameters.Item("@LastName").Value = txtLName.Text
-            insertCmd.Parameters.Item("@Address").Value = txtAdd.Text
-            insertCmd.Parameters.Item("@City").Value = txtCity.Text
-            insertCmd.Parameters.Item("@State").Value = txtState.Text
-            insertCmd.Parameters.Item("@Zip").Value = txtZip.Text
-            insertCmd.Parameters.Item("@Phone").Value = txtPhone.Text
-            insertCmd.Parameters.Item("@Email").Value = txtEMail.Text
-            insertCmd.Parameters.Item("@CreditCardNum").Value = txtCCNo.Text
-            ' Both date fields are passed as text, so the conversion to DateTime happens when the
-            ' command executes. Text that cannot be read as a date fails there and ends up in the
-            ' Catch block.
-            insertCmd.Parameters.Item("@DOB").Value = txtDOB.Text
-            insertCmd.Parameters.Item("@CreditCardValidUpto").Value = txtExpDate.Text
-            insertCmd.ExecuteNonQuery()
+                insertCmd.Parameters.Item("@CustId").Value = CustID
+                insertCmd.Parameters.Item("@FirstName").Value = txtFname.Text
+                insertCmd.Parameters.Item("@LastName").Value = txtLName.Text
+                insertCmd.Parameters.Item("@Address").Value = txtAdd.Text
+                insertCmd.Parameters.Item("@City").Value = txtCity.Text
+                insertCmd.Parameters.Item("@State").Value = txtState.Text
+                insertCmd.Parameters.Item("@Zip").Value = txtZip.Text
+                insertCmd.Parameters.Item("@Phone").Value = txtPhone.Text
+                insertCmd.Parameters.Item("@Email").Value = txtEMail.Text
+                insertCmd.Parameters.Item("@CreditCardNum").Value = txtCCNo.Text
+                ' Both date fields are passed as text, so the conversion to DateTime happens when the
+                ' command executes. Text that cannot be read as a date fails there and ends up in the
+                ' Catch block.
+                insertCmd.Parameters.Item("@DOB").Value = txtDOB.Text
+                insertCmd.Parameters.Item("@CreditCardValidUpto").Value = txtExpDate.Text
+                insertCmd.ExecuteNonQuery()
+            End SyncLock
             objSqlConnection.Close()
 
             lblError.Visible = True

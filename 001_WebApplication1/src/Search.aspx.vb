@@ -2,6 +2,7 @@ Imports System.Web.UI.WebControls
 
 Public Class Search
     Inherits System.Web.UI.Page
+    Private Shared ReadOnly NextIdLock As New Object
     Protected WithEvents DataGrid1 As System.Web.UI.WebControls.DataGrid
     Private Cart As New DataTable
     Protected WithEvents LblCCNum As System.Web.UI.WebControls.Label
@@ -387,41 +388,45 @@ Public Class Search
             sqlString = "Select IsNull(Max(convert(int,substring(OrderID,2,4))),0)+1 as orderId from Orders"
             con = New SqlClient.SqlConnection(strConnect)
             Cmd = New SqlClient.SqlCommand(sqlString, con)
-            con.Open()
-            Dim DR As SqlClient.SqlDataReader
-            DR = Cmd.ExecuteReader()
-            While DR.Read
-                OrderId1 = (DR.GetInt32(0))
-            End While
-            DR.Close()
-            con.Close()
-            'check the number of characters in the order number, then pad with zeros accordingly
-            OrderId12 = OrderId1
-            OrderId1 = "O"
-            If OrderId12.Length = 1 Then
-                OrderId1 = OrderId1 & "000"
-            ElseIf OrderId12.Length = 2 Then
-                OrderId1 = OrderId1 & "00"
-            ElseIf OrderId12.Length = 3 Then
-                OrderId1 = OrderId1 & "0"
-            End If
-            OrderId1 = OrderId1 & OrderId12
+            ' One request at a time reads the highest number and inserts the next one, so requests at
+            ' the same moment get different IDs.
+            SyncLock NextIdLock
+                con.Open()
+                Dim DR As SqlClient.SqlDataReader
+                DR = Cmd.ExecuteReader()
+                While DR.Read
+                    OrderId1 = (DR.GetInt32(0))
+                End While
+                DR.Close()
+                con.Close()
+                'check the number of characters in the order number, then pad with zeros accordingly
+                OrderId12 = OrderId1
+                OrderId1 = "O"
+                If OrderId12.Length = 1 Then
+                    OrderId1 = OrderId1 & "000"
+                ElseIf OrderId12.Length = 2 Then
+                    OrderId1 = OrderId1 & "00"
+                ElseIf OrderId12.Length = 3 Then
+                    OrderId1 = OrderId1 & "0"
+                End If
+                OrderId1 = OrderId1 & OrderId12
 
-            'create the order
-            '1-Insert the record in Orders table
+                'create the order
+                '1-Insert the record in Orders table
 
-            CustomerId = Session("CustId")
+                CustomerId = Session("CustId")
 
-            con.Open()
-            strSQL = "Insert Into Orders Values(@OrderId,@OrderDate,@CustId,@NoItems,@TotalPrice)"
+                con.Open()
+                strSQL = "Insert Into Orders Values(@OrderId,@OrderDate,@CustId,@NoItems,@TotalPrice)"
 
-            recInsert = New SqlClient.SqlCommand(strSQL, con)
-            recInsert.Parameters.AddWithValue("@OrderId", OrderId1)
-            recInsert.Parameters.AddWithValue("@OrderDate", CStr(Now))
-            recInsert.Parameters.AddWithValue("@CustId", If(CustomerId, ""))
-            recInsert.Parameters.AddWithValue("@NoItems", NoItems)
-            recInsert.Parameters.AddWithValue("@TotalPrice", Cnt1)
-            recInsert.ExecuteNonQuery()
+                recInsert = New SqlClient.SqlCommand(strSQL, con)
+                recInsert.Parameters.AddWithValue("@OrderId", OrderId1)
+                recInsert.Parameters.AddWithValue("@OrderDate", CStr(Now))
+                recInsert.Parameters.AddWithValue("@CustId", If(CustomerId, ""))
+                recInsert.Parameters.AddWithValue("@NoItems", NoItems)
+                recInsert.Parameters.AddWithValue("@TotalPrice", Cnt1)
+                recInsert.ExecuteNonQuery()
+            End SyncLock
             recInsert = Nothing
             con.Close()
 

@@ -27,6 +27,18 @@ Public Class AddPagesTests
     End Sub
 
     <Fact>
+    Public Sub ProducersAddedAtOnceEachGetTheirOwnCode()
+        Dim count As Integer = CInt(PageClient.Scalar("select count(*) from Producer"))
+        Dim clients As PageClient() = Enumerable.Range(0, 8).Select(Function(i) New PageClient()).ToArray()
+        For Each client As PageClient In clients
+            client.Get("AddNewProducer.aspx")
+        Next
+        Dim labels As String() = clients.AsParallel().WithDegreeOfParallelism(8).Select(Function(c) Label(c.Post("txtName", "At Once", "CmdAddNewProducer", "Add Producer"), "lblError")).ToArray()
+        Assert.All(labels, Sub(text) Assert.Equal("Producer Added Successfully", text))
+        Assert.Equal(count + 8, CInt(PageClient.Scalar("select count(*) from Producer")))
+    End Sub
+
+    <Fact>
     Public Sub AddNewDirectorAddsTheNextDirectorWithDateOfBirth()
         Dim id As String = NextId("D", "DirID", "Director")
         Dim html As String = Submit("AddNewDirector.aspx", "txtFName", "Test", "txtLName", "Director", "txtDOB", "1970-05-01", "txtBGround", "Shorts", "CmdAddNewDir", "Add Director")
@@ -68,7 +80,7 @@ Public Class AddPagesTests
     <InlineData("AddNewDirector.aspx", "Director", "DirID", "insert into Director values (@p0, 'x', 'x', '1970-01-01', 'x')", "txtDOB", "1970-05-01", "CmdAddNewDir", "Add Director")>
     <InlineData("addNewActor.aspx", "Actor", "ActorID", "insert into Actor values (@p0, 'x', 'x', '1970-01-01', 'x')", "txtDOB", "1985-12-24", "CmdAddNewActor", "Add Actor")>
     <InlineData("AddNewMovies.aspx", "Movie", "MovID", "insert into Movie values (@p0, 'x', 'D0001', 'P0001', 90, 'x', 'Drama', 2020)", "txtDuration", "99", "txtRelYear", "2001", "CmdAddNewMovies", "Add Movie")>
-    <InlineData("AddNewVideo.aspx", "Video", "VideoID", "insert into Video values (@p0, 'M0001', 'DVD', 1.50)", "txtPrice", "7.25", "CmdAddNewVideo", "Add Video")>
+    <InlineData("AddNewVideo.aspx", "Video", "VideoID", "insert into Video values (@p0, 'M0001', 'DVD', 1.50)", "txtFormat", "DVD", "txtPrice", "7.25", "CmdAddNewVideo", "Add Video")>
     Public Sub PastNinetyNineTheNextIdKeepsFourDigits(ByVal page As String, ByVal table As String, ByVal column As String, ByVal insert As String, ByVal ParamArray fields() As String)
         Dim prefix As String = column.Substring(0, 1)
         PageClient.Scalar(insert, prefix & "0099")

@@ -41,6 +41,17 @@ Public Class CustomerPagesTests
     End Sub
 
     <Fact>
+    Public Sub CustomersRegisteringAtOnceEachGetTheirOwnId()
+        Dim clients As PageClient() = Enumerable.Range(0, 8).Select(Function(i) New PageClient()).ToArray()
+        For Each client As PageClient In clients
+            client.Get("Registration.aspx")
+        Next
+        Dim labels As String() = clients.AsParallel().WithDegreeOfParallelism(8).Select(Function(c) Label(Register("1985-02-03", c), "lblError")).ToArray()
+        Assert.All(labels, Sub(text) Assert.StartsWith("Customer Created Successfully", text))
+        Assert.Equal(8, labels.Distinct().Count())
+    End Sub
+
+    <Fact>
     Public Sub LoginAcceptsAKnownCustomerIdOnly()
         Dim client As New PageClient()
         client.Get("Login.aspx")
@@ -101,6 +112,20 @@ Public Class CustomerPagesTests
         Assert.Equal("C0003", PageClient.Scalar("select CustID from Orders where OrderID = @p0 and TotalQtyOrdered = 3", order))
         Assert.Equal(3 * CDec(PageClient.Scalar("select Price from Video where VideoID = @p0", video)), PageClient.Scalar("select OrderValue from Orders where OrderID = @p0", order))
         Assert.Equal(3, CInt(PageClient.Scalar("select Qty from OrderDetail where OrderID = @p0 and VideoID = @p1", order, video)))
+    End Sub
+
+    <Fact>
+    Public Sub CustomersOrderingAtOnceEachGetTheirOwnOrder()
+        Dim count As Integer = CInt(PageClient.Scalar("select count(*) from Orders where CustID = 'C0001'"))
+        Dim clients As PageClient() = Enumerable.Range(0, 6).Select(Function(i) New PageClient()).ToArray()
+        For Each client As PageClient In clients
+            client.Get("Login.aspx")
+            client.Post("txtCustID", "C0001", "btnLogin", "Login")
+            client.Post("lstSearch", "Movie", "txtSearch", "Harbor", "CmdSearch", "Search")
+            Click(client, "Add to Cart", "<td>M0001</td>")
+        Next
+        clients.AsParallel().WithDegreeOfParallelism(6).ForAll(Sub(c) c.Post("CmdPlaceOrder", "Place Order"))
+        Assert.Equal(count + 6, CInt(PageClient.Scalar("select count(*) from Orders where CustID = 'C0001'")))
     End Sub
 
     <Fact>
