@@ -113,9 +113,9 @@ Public Class AddNewDirector
             lblError.Text = "Director Added Successfully"
         Catch objExp As Exception
 
+            Con.Close()
             lblError.Visible = True
-            ' This shows only the exception's Source, not its message.
-            lblError.Text = objExp.Source.ToString
+            lblError.Text = objExp.Message
         End Try
     End Sub
 End Class

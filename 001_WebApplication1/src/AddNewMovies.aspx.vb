@@ -259,9 +259,9 @@ Public Class AddNewMovies
 
         Catch ex As Exception
 
+            Sql_Connection.Close()
             Label8.Visible = True
-            ' Only the exception's Source is shown, not its Message.
-            Label8.Text = ex.Source.ToString()
+            Label8.Text = ex.Message
         End Try
 
     End Sub

@@ -72,9 +72,9 @@ Public Class AddNewProducer
             lblError.Visible = True
             lblError.Text = "Producer Added Successfully"
         Catch err As Exception
+            oConn.Close()
             lblError.Visible = True
-            ' Shows only the error's Source, not its message.
-            lblError.Text = err.Source.ToString()
+            lblError.Text = err.Message
         End Try
     End Sub
 End Class

@@ -98,8 +98,9 @@ Public Class AddNewVideo
             lblError.Visible = True
             lblError.Text = "Video Added Successfully"
         Catch err As Exception
+            oConn.Close()
             lblError.Visible = True
-            lblError.Text = err.Source.ToString()
+            lblError.Text = err.Message
         End Try
 
     End Sub

@@ -148,7 +148,7 @@ Public Class Video
         Catch err As Exception
 
             lblError.Visible = True
-            lblError.Text = err.Source.ToString()
+            lblError.Text = err.Message
 
         End Try
 
@@ -219,7 +219,7 @@ Public Class Video
         Catch err As Exception
 
             lblError.Visible = True
-            lblError.Text = err.Source.ToString()
+            lblError.Text = err.Message
 
         End Try
 

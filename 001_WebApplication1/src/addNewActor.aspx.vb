@@ -114,8 +114,7 @@ Public Class AddNewActor
             lblError.Text = "Actor added Successfully"
         Catch objException As Exception
             lblError.Visible = True
-            ' Only the name of the failing source is shown, not the error message.
-            lblError.Text = objException.Source.ToString
+            lblError.Text = objException.Message
         End Try
 
     End Sub
