@@ -251,48 +251,37 @@ Public Class Customer
         'Constantly repeat over and over getting a reference to the textbox.
 
 
-        tb = CType(CType(CType(e.Item.Cells(3), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(3).Controls(0), System.Web.UI.WebControls.TextBox)
         FirstName = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(4), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(4).Controls(0), System.Web.UI.WebControls.TextBox)
         LastName = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(5), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(5).Controls(0), System.Web.UI.WebControls.TextBox)
         Address = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(6), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(6).Controls(0), System.Web.UI.WebControls.TextBox)
         City = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(7), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(7).Controls(0), System.Web.UI.WebControls.TextBox)
         State = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(8), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(8).Controls(0), System.Web.UI.WebControls.TextBox)
         Zip = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(9), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(9).Controls(0), System.Web.UI.WebControls.TextBox)
         Phone = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(10), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(10).Controls(0), System.Web.UI.WebControls.TextBox)
         Email = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(11), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(11).Controls(0), System.Web.UI.WebControls.TextBox)
         Dob = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(12), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(12).Controls(0), System.Web.UI.WebControls.TextBox)
         CreditCardNum = tb.Text
 
-        tb = CType(CType(CType(e.Item.Cells(13), System.Web.UI.WebControls.TableCell). _
-         Controls(0), System.Web.UI.WebControls.TextBox), System.Web.UI.WebControls.TextBox)
+        tb = CType(e.Item.Cells(13).Controls(0), System.Web.UI.WebControls.TextBox)
         CreditCardValidUpto = tb.Text
 
 

@@ -131,9 +131,8 @@ Public Class Producer1
         Dim ProdID As String =  _
            DataGrid1.DataKeys(e.Item.ItemIndex).ToString()
 
-        Dim txtProdID As TextBox = CType(CType(e.Item.Cells(3). _
-           Controls(0), TextBox), TextBox)
-        Dim strName As String = txtProdID.Text
+        Dim txtName As TextBox = CType(e.Item.Cells(3).Controls(0), TextBox)
+        Dim strName As String = txtName.Text
 
         ' Find the row to update
         Dim mRow As dsProducer.ProducerRow
