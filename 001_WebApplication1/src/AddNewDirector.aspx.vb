@@ -89,21 +89,21 @@ Public Class AddNewDirector
                 Dim iCmd As New SqlCommand(lstrSql, Con)
 
                 iCmd.Parameters.Add(New SqlParameter("@DirId", SqlDbType.VarChar, 11))
-                iCmd.Parameters("@DirId").Value = CType(NextDirId, String)
+                iCmd.Parameters("@DirId").Value = NextDirId
 
                 iCmd.Parameters.Add(New SqlParameter("@FirstName", SqlDbType.VarChar, 40))
-                iCmd.Parameters("@FirstName").Value = CType(txtFName.Text, String)
+                iCmd.Parameters("@FirstName").Value = txtFName.Text
 
                 iCmd.Parameters.Add(New SqlParameter("@LastName", SqlDbType.VarChar, 40))
-                iCmd.Parameters("@LastName").Value = CType(txtLName.Text, String)
+                iCmd.Parameters("@LastName").Value = txtLName.Text
 
                 iCmd.Parameters.Add(New SqlParameter("@DOB", SqlDbType.DateTime, 8))
                 ' The date of birth goes in as text and is converted when the command runs. Text that
                 ' is not a date fails there and ends in the Catch.
-                iCmd.Parameters("@DOB").Value = CType(txtDOB.Text, String)
+                iCmd.Parameters("@DOB").Value = txtDOB.Text
 
                 iCmd.Parameters.Add(New SqlParameter("@BackGround", SqlDbType.VarChar, 255))
-                iCmd.Parameters("@BackGround").Value = CType(txtBGround.Text, String)
+                iCmd.Parameters("@BackGround").Value = txtBGround.Text
 
 
                 iCmd.ExecuteNonQuery()
