@@ -165,7 +165,7 @@ Public Class Movies
             Dim strMovID As String = DataGrid1.DataKeys.Item(e.Item.ItemIndex).ToString()
             Dim updateRow As dsMovies.MovieRow
 
-            Dim txtID As TextBox
+            Dim tb As TextBox
             Dim txtTitle As String
             Dim txtDirId As String
             Dim txtProdId As String
@@ -176,26 +176,26 @@ Public Class Movies
 
             ' Cells 3 to 9 must match the grid's column order; moving a column changes which field
             ' each box feeds.
-            txtID = CType(e.Item.Cells(3).Controls(0), TextBox)
-            txtTitle = txtID.Text
+            tb = CType(e.Item.Cells(3).Controls(0), TextBox)
+            txtTitle = tb.Text
 
-            txtID = CType(e.Item.Cells(4).Controls(0), TextBox)
-            txtDirId = txtID.Text
+            tb = CType(e.Item.Cells(4).Controls(0), TextBox)
+            txtDirId = tb.Text
 
-            txtID = CType(e.Item.Cells(5).Controls(0), TextBox)
-            txtProdId = txtID.Text
+            tb = CType(e.Item.Cells(5).Controls(0), TextBox)
+            txtProdId = tb.Text
 
-            txtID = CType(e.Item.Cells(6).Controls(0), TextBox)
-            txtDuration = txtID.Text
+            tb = CType(e.Item.Cells(6).Controls(0), TextBox)
+            txtDuration = tb.Text
 
-            txtID = CType(e.Item.Cells(7).Controls(0), TextBox)
-            txtDescription = txtID.Text
+            tb = CType(e.Item.Cells(7).Controls(0), TextBox)
+            txtDescription = tb.Text
 
-            txtID = CType(e.Item.Cells(8).Controls(0), TextBox)
-            txtCategory = txtID.Text
+            tb = CType(e.Item.Cells(8).Controls(0), TextBox)
+            txtCategory = tb.Text
 
-            txtID = CType(e.Item.Cells(9).Controls(0), TextBox)
-            txtYear = txtID.Text
+            tb = CType(e.Item.Cells(9).Controls(0), TextBox)
+            txtYear = tb.Text
             ' If the row has left the database since the last Fill, this returns Nothing and the
             ' assignments below throw.
             updateRow = DsMovies1.Movie.FindByMovID(strMovID)
@@ -221,7 +221,7 @@ Public Class Movies
             ' Update(DataSet) writes the default "Table", which the mapping routes to Movie. The
             ' WHERE clause compares the original values, so a row changed elsewhere matches
             ' nothing and the adapter raises a concurrency error.
-            sqlDataAdapter1.Update(DsMovies1)
+            SqlDataAdapter1.Update(DsMovies1)
 
             ' -1 leaves edit mode.
             DataGrid1.EditItemIndex = -1
@@ -236,7 +236,7 @@ Public Class Movies
 
             ' Delete only marks the row; the next Update sends the DELETE.
             deleteRow.Delete()
-            sqlDataAdapter1.Update(DsMovies1, "Movie")
+            SqlDataAdapter1.Update(DsMovies1, "Movie")
             DataGrid1.DataBind()
         End Sub
 
@@ -256,7 +256,7 @@ Public Class Movies
         End Sub
 
         Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-            sqlDataAdapter1.Update(DsMovies1, "Movie")
+            SqlDataAdapter1.Update(DsMovies1, "Movie")
             DataGrid1.DataBind()
         End Sub
 
