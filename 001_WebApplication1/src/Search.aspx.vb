@@ -169,20 +169,14 @@ Public Class Search
     End Sub
     Private Sub DataGrid1_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles DataGrid1.ItemCommand
 
-        Dim Msg As String
         If Session("UserLoggedIn") <> "Yes" Then
-            Dim abc1 As String
-            abc1 = (e.CommandName.ToString())
-            If abc1 = "Page" Then
+            If e.CommandName = "Page" Then
                 Exit Sub
             End If
-            Msg = LblSelectMovies.Text
             LblSelectMovies.Text = "You Need to Login before adding an Item to your cart.If you have not Registered, then register yourself to Place and Order"
             Exit Sub
         Else
-            Dim abc As String
-            abc = (e.CommandName.ToString())
-            If abc = "Page" Then
+            If e.CommandName = "Page" Then
                 Exit Sub
             End If
 
@@ -325,7 +319,6 @@ Public Class Search
         'Delete the selected item from the shopping cart
 
         Dim DelMedia As String
-        Dim NewRow1 As DataRow
         DelMedia = (e.Item.Cells(4).Text)
 
         Cart = Session("ShoppingCart")
@@ -361,22 +354,20 @@ Public Class Search
         Else
             Label2.Visible = False
             Dim strConnect As Object
-            Dim Cnt1 As Decimal = 0
+            Dim TotalPrice As Decimal = 0
             NoItems = 0
-            Dim OrderId1 As String
-            Dim OrderId12 As String
-            Dim o1 As Integer
+            Dim OrderId As String
+            Dim OrderNumber As String
             Dim VideoId, strSQL, CustomerId, Quantity As String
 
             Dim Price1 As Decimal, Quantity1 As Integer
 
 
             For j = 0 To Count1 - 1
-                o1 = j
-                Price1 = (CartView.Table.Rows(o1).Item(4))
-                Quantity1 = (CartView.Table.Rows(o1).Item(5))
-                NoItems = NoItems + CartView.Table.Rows(o1).Item(5)
-                Cnt1 = Cnt1 + (Quantity1 * Price1)
+                Price1 = (CartView.Table.Rows(j).Item(4))
+                Quantity1 = (CartView.Table.Rows(j).Item(5))
+                NoItems = NoItems + CartView.Table.Rows(j).Item(5)
+                TotalPrice = TotalPrice + (Quantity1 * Price1)
             Next
 
             strConnect = Application("strConnect")
@@ -395,21 +386,21 @@ Public Class Search
                 Dim DR As SqlClient.SqlDataReader
                 DR = Cmd.ExecuteReader()
                 While DR.Read
-                    OrderId1 = (DR.GetInt32(0))
+                    OrderId = (DR.GetInt32(0))
                 End While
                 DR.Close()
                 con.Close()
                 'check the number of characters in the order number, then pad with zeros accordingly
-                OrderId12 = OrderId1
-                OrderId1 = "O"
-                If OrderId12.Length = 1 Then
-                    OrderId1 = OrderId1 & "000"
-                ElseIf OrderId12.Length = 2 Then
-                    OrderId1 = OrderId1 & "00"
-                ElseIf OrderId12.Length = 3 Then
-                    OrderId1 = OrderId1 & "0"
+                OrderNumber = OrderId
+                OrderId = "O"
+                If OrderNumber.Length = 1 Then
+                    OrderId = OrderId & "000"
+                ElseIf OrderNumber.Length = 2 Then
+                    OrderId = OrderId & "00"
+                ElseIf OrderNumber.Length = 3 Then
+                    OrderId = OrderId & "0"
                 End If
-                OrderId1 = OrderId1 & OrderId12
+                OrderId = OrderId & OrderNumber
 
                 'create the order
                 '1-Insert the record in Orders table
@@ -420,11 +411,11 @@ Public Class Search
                 strSQL = "Insert Into Orders Values(@OrderId,@OrderDate,@CustId,@NoItems,@TotalPrice)"
 
                 recInsert = New SqlClient.SqlCommand(strSQL, con)
-                recInsert.Parameters.AddWithValue("@OrderId", OrderId1)
+                recInsert.Parameters.AddWithValue("@OrderId", OrderId)
                 recInsert.Parameters.AddWithValue("@OrderDate", CStr(Now))
                 recInsert.Parameters.AddWithValue("@CustId", If(CustomerId, ""))
                 recInsert.Parameters.AddWithValue("@NoItems", NoItems)
-                recInsert.Parameters.AddWithValue("@TotalPrice", Cnt1)
+                recInsert.Parameters.AddWithValue("@TotalPrice", TotalPrice)
                 recInsert.ExecuteNonQuery()
             End SyncLock
             recInsert = Nothing
@@ -438,7 +429,7 @@ Public Class Search
                 Quantity = CartView.Table.Rows(b).Item(5)
                 strSQL = "Insert Into OrderDetail(OrderId,VideoId,Qty) Values(@OrderId,@VideoId,@Qty)"
                 recInsert = New SqlClient.SqlCommand(strSQL, con)
-                recInsert.Parameters.AddWithValue("@OrderId", OrderId1)
+                recInsert.Parameters.AddWithValue("@OrderId", OrderId)
                 recInsert.Parameters.AddWithValue("@VideoId", VideoId)
                 recInsert.Parameters.AddWithValue("@Qty", Quantity)
                 recInsert.ExecuteNonQuery()
