@@ -219,27 +219,27 @@ Public Class Form1
             ' The path is built by concatenation, so the destination text must end with a
             ' backslash. With no encoding given, the writer uses UTF-8. Each report rewrites
             ' Summary.xml, so it holds only the latest memo and amount.
-            Dim mywz As New Xml.XmlTextWriter(txtDest.Text & "Summary.xml", Nothing)
+            Dim myWriter As New Xml.XmlTextWriter(txtDest.Text & "Summary.xml", Nothing)
 
             'start configuring xml file...
-            mywz.Formatting = Formatting.Indented
-            mywz.WriteComment("Summary of sales at MyMovies")
-            mywz.WriteStartElement("Sales")
+            myWriter.Formatting = Formatting.Indented
+            myWriter.WriteComment("Summary of sales at MyMovies")
+            myWriter.WriteStartElement("Sales")
 
-            mywz.WriteStartElement("Date")
+            myWriter.WriteStartElement("Date")
             ' This is the date the file was processed, written in the current culture's format.
-            mywz.WriteAttributeString("Date", Convert.ToString(Date.Today))
-            mywz.WriteElementString("Memo", Mymemo)
-            mywz.WriteElementString("Amount", Mymoney)
+            myWriter.WriteAttributeString("Date", Convert.ToString(Date.Today))
+            myWriter.WriteElementString("Memo", Mymemo)
+            myWriter.WriteElementString("Amount", Mymoney)
 
             'close the main tag
-            mywz.WriteEndElement()
+            myWriter.WriteEndElement()
             ' The first end closes Date, and this one closes Sales.
-            mywz.WriteEndElement()
+            myWriter.WriteEndElement()
 
             'close the file maybe
-            mywz.Flush()
-            mywz.Close()
+            myWriter.Flush()
+            myWriter.Close()
 
 
             'change icon status
@@ -373,7 +373,7 @@ Public Class Form1
 
             Catch ex As Exception
 
-                MsgBox(ex.Message.ToString)
+                MsgBox(ex.Message)
 
             End Try
         End If
